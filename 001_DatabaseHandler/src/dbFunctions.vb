@@ -1,6 +1,6 @@
 Imports System
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Configuration
 Imports System.Windows.Forms
 Imports System.Xml
@@ -205,7 +205,7 @@ Public Class dbFunctions
     Public Sub CheckAndUpdateDatabaseInternal(ByVal connectionPath As String)
         Try
             Dim allTables As New List(Of String)
-            Dim pnrWatcherDB As New System.Data.OleDb.OleDbConnection(String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0}", connectionPath))
+            Dim pnrWatcherDB As New OleDb.OleDbConnection(String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0}", connectionPath))
             pnrWatcherDB.Open()
 
             ' The restrictions are catalog, schema, table name and type. Passing "TABLE" leaves
