@@ -8,7 +8,7 @@ Imports System.IO
 ''' </summary>
 Public Class PelvirioSettings
 
-    Private Shared settingsFileLocation As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Pelvirio\PNRWatcherSettings.xml")
+    Private Shared settingsFileLocation As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Pelvirio", "PNRWatcherSettings.xml")
     Public Shared settingsFile As XmlDocument
 
     Public Shared Sub Initialise()

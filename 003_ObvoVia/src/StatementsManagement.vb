@@ -10,7 +10,7 @@ Public Class StatementsManagement
     ''' <summary>
     ''' The subfolder is created by createNewStatementsDoc when it does not exist.
     ''' </summary>
-    Private Shared StatementsPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Pelvirio\statements.xml")
+    Private Shared StatementsPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Pelvirio", "statements.xml")
     Private Shared Property StatementsXML As XmlDocument
         Get
             ' After CleanUp this gives an empty document, not the file's contents, until
