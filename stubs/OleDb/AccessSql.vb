@@ -8,15 +8,17 @@ Friend Module AccessSql
     Private ReadOnly Replacements As String(,) = {
         {"\]!\[", "].["},
         {"=\s*Yes\b", "=1"},
-        {"(?<col>\[\w+\]\.\[\w+\])(?<close>\)?)\s*(?<op><=|>=|<>|<|>|=)\s*#(?<day>\d{4}-\d{2}-\d{2})#", "date(${col})${close} ${op} '${day}'"},
+        {"(?<col>\[\w+\]\.\[\w+\])(?<close>\)?)\s*(?<op><=|>=|<>|<|>|=)\s*#(?<day>\d{4}-\d{2}-\d{2})#", "julianday(${col})${close} ${op} julianday('${day}')"},
         {"\+", "||"},
         {"\bLong\s+NOT\s+NULL\s+IDENTITY\(1,1\)\s+PRIMARY\s+KEY", "INTEGER PRIMARY KEY AUTOINCREMENT NOT NULL"},
-        {"\bLongText\b", "TEXT"}}
+        {"\bLongText\b", "TEXT"},
+        {"\bbit\b", "bit NOT NULL DEFAULT 0"}}
 
     ''' <summary>
-    ''' Translates outside string literals only. Dates are compared by their day, whatever text
-    ''' form SQLite holds them in, as Jet compares date values. An ALTER TABLE adding several
-    ''' columns becomes one statement a column.
+    ''' Translates outside string literals only. A #date# is midnight of that day, compared with the
+    ''' stored date and time whatever text form SQLite holds it in, as Jet compares date values. A
+    ''' Yes/No (bit) column is never null and defaults to No, as in Jet. An ALTER TABLE adding
+    ''' several columns becomes one statement a column.
     ''' </summary>
     Friend Function ToSqlite(ByVal sql As String) As String
         Dim result As New StringBuilder
