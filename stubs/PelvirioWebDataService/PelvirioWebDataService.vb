@@ -31,7 +31,8 @@ Public Module PelvirioWebDataService
     End Function
 
     ''' <summary>
-    ''' Answers requests one by one until the listener is closed.
+    ''' Answers requests one by one until the listener is stopped (Stop: Mono's Close leaves
+    ''' IsListening true).
     ''' </summary>
     Public Sub Serve(ByVal listener As HttpListener)
         Do While listener.IsListening
@@ -84,7 +85,7 @@ Public Module PelvirioWebDataService
     ''' </summary>
     Private Function Decodes() As Dictionary(Of String, String)
         If table Is Nothing Then
-            Dim dataFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(PelvirioWebDataService).Assembly.Location), "decodes.csv")
+            Dim dataFile As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "decodes.csv")
             table = IO.File.ReadAllLines(dataFile).Skip(1).Select(Function(line) line.Split({","c}, 3)).ToDictionary(Function(f) f(0) & "," & f(1), Function(f) f(2))
         End If
         Return table
