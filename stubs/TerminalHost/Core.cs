@@ -52,14 +52,12 @@ namespace Travelport.Smartpoint.Helpers.Core
         public event EventHandler<TerminalEventArgs> OnTerminalPreSend;
 
         /// <summary>
-        /// Gives the entry to the plug-ins before it would be sent; the returned arguments carry what
-        /// they left of it and whether they handled it.
+        /// Gives the entry to the plug-ins before it would be sent; they may change args.TerminalEntry
+        /// and set args.Handled.
         /// </summary>
-        public TerminalEventArgs RaiseTerminalPreSend(string entry)
+        public void RaiseTerminalPreSend(TerminalEventArgs args)
         {
-            var args = new TerminalEventArgs(entry);
             OnTerminalPreSend?.Invoke(this, args);
-            return args;
         }
     }
 }
