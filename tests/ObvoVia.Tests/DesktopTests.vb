@@ -64,4 +64,53 @@ Public Class DesktopTests
         Assert.Equal("FDLONPAR", r)
         Assert.Equal({"Incorrect number of fields entered"}, seen)
     End Sub
+
+    <Fact>
+    Public Sub PromptPatternMissAsksAgainAndCancelGivesNothing()
+        Dim seen As New List(Of String)
+        Dim r = Drive(Function() Actions.promptForInput({"Flight?", "X{0}", "/^\d{3}$/"}),
+                      Type("AB"), Message("Error Occurred", seen), Dialog(Input, Sub(f) Press(f, "cancelButton")))
+        Assert.Equal("", r)
+        Assert.Equal({"Input does not match required format, please try again"}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub SelectFromTableGivesTheChosenValue()
+        Dim ds As New DataSet
+        ds.Tables.Add("lookUpTables").Columns.AddRange({New DataColumn("LookUpTableName"), New DataColumn("LookUpTableData")})
+        ds.Tables(0).Rows.Add("CLS", "[Y]Economy,[C]Business")
+        TableManagement.allTables = ds
+        Try
+            Dim shown As String = Nothing
+            Dim r = Drive(Function() Actions.SelectFromTable({"Class?", "N{0}", "CLS"}),
+                          Dialog(Input, Sub(f)
+                                            Dim c = f.Controls.OfType(Of ComboBox).Single()
+                                            c.SelectedIndex = 1
+                                            shown = c.Text
+                                            Press(f)
+                                        End Sub))
+            Assert.Equal("NC", r)
+            Assert.Equal("Business", shown)
+            Assert.Equal("", Drive(Function() Actions.SelectFromTable({"Class?", "N{0}", "CLS"}), Dialog(Input, Sub(f) Press(f, "cancelButton"))))
+        Finally
+            TableManagement.allTables = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ShowTriggersListsTheLoadedTriggers()
+        ' A booking without a PCC loads no triggers, so the list is the one set here.
+        Dim b As New BFRetrievedActions("<B><GenPNRInfo><CurAgncyPCC/></GenPNRInfo><SessionInfo><AreaInfoResp><AAAAreaAry><AAAAreaInfo><AgntID/></AAAAreaInfo></AAAAreaAry></AreaInfoResp></SessionInfo></B>")
+        Try
+            TriggerManagement.TriggerArray = New ArrayList From {New TriggerMatrix With {.BasicTrigger = "TK*", .RegexTrigger = "(?:^TK\*\b)"}}
+            Dim seen As New List(Of String)
+            Drive(Function()
+                      b.showTriggers()
+                      Return 0
+                  End Function, Message("PNR Watcher Triggers", seen))
+            Assert.Equal("Triggers Are:" & Environment.NewLine & "(?:^TK\*\b)-TK[*];" & Environment.NewLine, seen.Single())
+        Finally
+            b.Close()
+        End Try
+    End Sub
 End Class
