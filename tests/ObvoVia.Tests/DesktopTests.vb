@@ -24,6 +24,7 @@ Public Class DesktopTests
                                 End Sub
             tm.Start()
             Dim r As T = body()
+            Assert.True(Now < deadline, "forms left open")
             Assert.Equal(steps.Length, i)
             Return r
         End Using
@@ -111,6 +112,37 @@ Public Class DesktopTests
             Assert.Equal("Triggers Are:" & Environment.NewLine & "(?:^TK\*\b)-TK[*];" & Environment.NewLine, seen.Single())
         Finally
             b.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AltFormRestoresItsLayoutAndSavesItOnClose()
+        Dim loc = GetType(PelvirioSettings).GetField("settingsFileLocation", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim old = loc.GetValue(Nothing), file = IO.Path.GetTempFileName()
+        loc.SetValue(Nothing, file)
+        IO.File.WriteAllText(file, "<S><ScreenHeight>400</ScreenHeight><ScreenWidth>420</ScreenWidth><SplitHeight>100</SplitHeight><SplitWidth>300</SplitWidth><ScreenX>30</ScreenX><ScreenY>40</ScreenY><MinWidth>360</MinWidth><MinHeight>300</MinHeight></S>")
+        Try
+            Dim seen As New List(Of String)
+            ' Mono centres the form after Load (CenterScreen), so only the size is checked.
+            Dim look = Sub(f As Alt_Form) seen.Add($"{f.Size} {f.gb_actions.Height} {f.MinimumSize}")
+            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", Sub(f)
+                                                                                    look(f)
+                                                                                    f.Width = 450
+                                                                                    Press(f, "btn_altForm")
+                                                                                End Sub))
+            Dim saved As New Xml.XmlDocument
+            saved.Load(file)
+            Assert.Equal("450,400,100,360,300", String.Join(",", {"ScreenWidth", "ScreenHeight", "SplitHeight", "MinWidth", "MinHeight"}.Select(Function(n) saved.SelectSingleNode("//" & n).InnerText)))
+            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", Sub(f)
+                                                                                    look(f)
+                                                                                    ' With no window manager on Xvfb, Mono has no active window for SendKeys,
+                                                                                    ' so Alt+C is handed to the form as its key preview would.
+                                                                                    GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Alt Or Keys.C)})
+                                                                                End Sub))
+            Assert.Equal({"{Width=420, Height=400} 100 {Width=360, Height=300}", "{Width=450, Height=400} 100 {Width=360, Height=300}"}, seen)
+        Finally
+            loc.SetValue(Nothing, old)
+            IO.File.Delete(file)
         End Try
     End Sub
 End Class
