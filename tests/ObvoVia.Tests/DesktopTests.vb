@@ -125,24 +125,45 @@ Public Class DesktopTests
             Dim seen As New List(Of String)
             ' Mono centres the form after Load (CenterScreen), so only the size is checked.
             Dim look = Sub(f As Alt_Form) seen.Add($"{f.Size} {f.gb_actions.Height} {f.MinimumSize}")
-            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", Sub(f)
-                                                                                    look(f)
-                                                                                    f.Width = 450
-                                                                                    Press(f, "btn_altForm")
-                                                                                End Sub))
+            Dim closeButton = Sub(f As Form)
+                                  look(f) : f.Width = 450 : Press(f, "btn_altForm")
+                              End Sub
+            ' With no window manager on Xvfb, Mono has no active window for SendKeys, so Alt+C is
+            ' handed to the form as its key preview would.
+            Dim altC = Sub(f As Form)
+                           look(f) : GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Alt Or Keys.C)})
+                       End Sub
+            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", closeButton))
             Dim saved As New Xml.XmlDocument
             saved.Load(file)
             Assert.Equal("450,400,100,360,300", String.Join(",", {"ScreenWidth", "ScreenHeight", "SplitHeight", "MinWidth", "MinHeight"}.Select(Function(n) saved.SelectSingleNode("//" & n).InnerText)))
-            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", Sub(f)
-                                                                                    look(f)
-                                                                                    ' With no window manager on Xvfb, Mono has no active window for SendKeys,
-                                                                                    ' so Alt+C is handed to the form as its key preview would.
-                                                                                    GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Alt Or Keys.C)})
-                                                                                End Sub))
+            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", altC))
             Assert.Equal({"{Width=420, Height=400} 100 {Width=360, Height=300}", "{Width=450, Height=400} 100 {Width=360, Height=300}"}, seen)
         Finally
             loc.SetValue(Nothing, old)
             IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LaunchersStartWhatTheyNameAndReportAFailure()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim script = IO.Path.Combine(dir, "mark.sh"), marks = IO.Path.Combine(dir, "marks")
+        IO.File.WriteAllText(script, $"#!/bin/sh{vbLf}echo ""x$1"" >> '{marks}'{vbLf}")
+        Process.Start("chmod", "+x " & script).WaitForExit()
+        Try
+            Actions.launchFile(script, "Maximised")
+            Actions.launchApp({script, "app"})
+            Actions.launchWeb({script})
+            Dim deadline = Now.AddSeconds(10)
+            While Now < deadline AndAlso (Not IO.File.Exists(marks) OrElse IO.File.ReadAllLines(marks).Length < 3)
+                Threading.Thread.Sleep(100)
+            End While
+            Assert.Equal({"x", "x", "xapp"}, IO.File.ReadAllLines(marks).OrderBy(Function(l) l))
+            Dim ex = Assert.Throws(Of SystemException)(Sub() Actions.launchApp({IO.Path.Combine(dir, "missing"), ""}))
+            Assert.StartsWith("Error Launching Application : " & Environment.NewLine, ex.Message)
+        Finally
+            IO.Directory.Delete(dir, True)
         End Try
     End Sub
 End Class
