@@ -149,7 +149,7 @@ Public Class MainProcessing
                     Try
                         'evaluate rule statement
                         oRuleNodesInBF = BookingFile.PNRInXML.XPath2SelectNodes("//PNRBFRetrieve[" & rulesXPath & "]")
-                    Catch xp2ex As XPath2Exception
+                    Catch xp2ex As XPath2Exception When xp2ex.ErrorCode = "XPST0003"
                         If xp2ex.ErrorCode = "XPST0003" Then
                             oRuleNodesInBF = BookingFile.PNRInXML.SelectNodes("//PNRBFRetrieve[" & rulesXPath & "]")
                         End If
@@ -165,6 +165,7 @@ Public Class MainProcessing
                             Return New ActionResults
                         Else
                             actionResults.ExceptionArray.Add(New AlertActionItem() With {.TableType = "Exception", .RuleName = ruleMatched, .Arguments = String.Format("Invalid Rule Logic: {0}", xpathmsg.ToString), .XPath = rulesXPath, .OrigXPath = origXPath, .TableInfo = tableInfo})
+                            Continue For
                         End If
 
                     End Try
@@ -392,7 +393,7 @@ Public Class MainProcessing
                                             ' the time down to tenths of a second, 13 digits. Two
                                             ' handoffs to the same folder within one tenth of a
                                             ' second use the same file name.
-                                            PNRInXmlEvaluateCandidate.Save(String.Format("{0}\{1:yyMMddHHmmssf}.xml", alertArguments, currentTime))
+                                            PNRInXmlEvaluateCandidate.Save(IO.Path.Combine(alertArguments, String.Format("{0:yyMMddHHmmssf}.xml", currentTime)))
 
                                         Case "Invoke Viewpoint Action"
                                     End Select

@@ -44,8 +44,8 @@ Public Class Utils
 
     Public Shared Sub SaveTimerResults()
         Dim strResult As String = NavTimer.GetResults()
-        ' Appends to a fixed path, so the file grows with every call.
-        System.IO.File.AppendAllText("c:\pelvirio\pnrwatchertimings.xml", strResult)
+        ' Appends to a file beside config.xml (c:\pelvirio by default), so it grows with every call.
+        System.IO.File.AppendAllText(IO.Path.Combine(IO.Path.GetDirectoryName(DatabaseHandler.dbFunctions.ConfigLocation), "pnrwatchertimings.xml"), strResult)
     End Sub
 
     ''' <summary>

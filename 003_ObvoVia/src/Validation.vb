@@ -39,9 +39,9 @@ Public Class Validation
             End Try
         Else
             If ValidPCCs.Contains(BookingPCC) Then
+                CurrentValidPCC = BookingPCC
                 TriggerManagement.setUpTriggers(False, String.Empty)
 
-                CurrentValidPCC = BookingPCC
             End If
 
 
@@ -77,11 +77,11 @@ Public Class Validation
 
             End Try
         Else
+            CurrentValidPCC = BookingPCC
 
             TriggerManagement.setUpTriggers(False, externalBookingFile)
 
 
-            CurrentValidPCC = BookingPCC
 
         End If
     End Sub

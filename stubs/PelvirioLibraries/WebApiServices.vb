@@ -1,6 +1,6 @@
 ' Stand-in for the maker's web API client (Pelvirio.ApplicationFramework.Shared.WebApiServices).
 ' ProductAuthorisation stands in for the licence server and always refuses. Decoders looks IATA
-' codes up in iata.csv beside this assembly.
+' codes up in iata.csv beside this assembly's own file (its CodeBase, also when it runs shadow-copied).
 Imports PelvirioSOASharedModels.Authorisation
 Imports PelvirioSOASharedModels.EncodeDecode
 
@@ -20,7 +20,7 @@ Namespace Pelvirio.ApplicationFramework.Shared.WebApiServices
         ''' </summary>
         Public Shared Function GetIATAInfoFromIATACode(ByVal iataCode As String) As IATAInfoRespDto
             If countries Is Nothing Then
-                Dim dataFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Decoders).Assembly.Location), "iata.csv")
+                Dim dataFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Decoders).Assembly.CodeBase).LocalPath), "iata.csv")
                 countries = IO.File.ReadAllLines(dataFile).Skip(1).Select(Function(line) line.Split(","c)).ToDictionary(Function(f) f(0), Function(f) f(1))
             End If
             Dim country As String = String.Empty
