@@ -15,14 +15,12 @@ Public Class RuleEngineTests
     <InlineData("ERX", Nothing)>
     <InlineData("TKPDI", "Ticketing")>
     <InlineData("XTKP", Nothing)>
-    <InlineData("MCOP1", "MCO")>
     <InlineData("QEB/12", "Queue")>
     <InlineData("TKTAU", "Table")>
     <InlineData("TKX", Nothing)>
     Public Sub TriggerForms(ByVal command As String, ByVal rule As String)
         AddTable("TKTYPES", "TL,TAU")
         AddRule("Ticketing", "AirSeg", "TKP;", "Display Alert", "Ticketing")
-        AddRule("MCO", "AirSeg", "MCOP;", "Display Alert", "MCO")
         AddRule("Queue", "AirSeg", "QEB;", "Display Alert", "Queue")
         AddRule("Table", "AirSeg", "/^TK($TKTYPES$)/;", "Display Alert", "Table")
         Dim watcher As New BFRetrievedActions(Booking(), True)

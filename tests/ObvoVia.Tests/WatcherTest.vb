@@ -25,6 +25,7 @@ Public MustInherit Class WatcherTest
     Protected Sub New()
         Directory.CreateDirectory(Dir)
         Reset()
+        ' The matched-statements file lives in the user's Documents; each test has its own.
         StatementsFile = Path.Combine(Dir, "statements.xml")
         GetType(StatementsManagement).GetField("StatementsPath", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, StatementsFile)
         DataDir = Directory.CreateDirectory(Path.Combine(Dir, "data")).FullName
