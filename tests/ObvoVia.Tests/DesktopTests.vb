@@ -2,8 +2,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports ObvoVia
 
-' The desktop tests share the code's static state and one display, so tests run one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class DesktopTests
     Const Input As String = "PNRWatcher User Input"
