@@ -9,8 +9,8 @@ INSERT INTO rules (Rulename, xpath, priority, actiontype1, actionargs1, actionse
   ('Short connection', 'AirSeg[@HoursToNextFlight [. <  "2" ]]', '2', 'Display Alert', 'Connection under 2 hours', 0,
    'Stop Cryptic Entry', 'End', 0, 1, 'ER;TKP;', 1, 'SALES?#?GROUPS?#?', NULL),
   ('No form of payment', 'count(FOP) = "0"', '3', 'Prompt For Input', 'Form of payment?#?F-{0}', 0,
-   NULL, NULL, NULL, 1, 'ER;', 1, 'SALES?#?', NULL),
+   NULL, NULL, 0, 1, 'ER;', 1, 'SALES?#?', NULL),
   ('Group deposit', 'count(FNameInfo) > "9"', '2', 'Display Alert', 'Group deposit due', 0,
-   NULL, NULL, NULL, 1, 'ET;', 1, 'GROUPS?#?', NULL),
+   NULL, NULL, 0, 1, 'ET;', 1, 'GROUPS?#?', NULL),
   ('Winter sale', 'AirSeg', '3', 'Display Alert', 'Winter sale fares', 0,
-   NULL, NULL, NULL, 1, 'ER;', 1, 'SALES?#?', '2024-03-31');
+   NULL, NULL, 0, 1, 'ER;', 1, 'SALES?#?', '2024-03-31');
