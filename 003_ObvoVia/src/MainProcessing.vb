@@ -150,9 +150,7 @@ Public Class MainProcessing
                         'evaluate rule statement
                         oRuleNodesInBF = BookingFile.PNRInXML.XPath2SelectNodes("//PNRBFRetrieve[" & rulesXPath & "]")
                     Catch xp2ex As XPath2Exception When xp2ex.ErrorCode = "XPST0003"
-                        If xp2ex.ErrorCode = "XPST0003" Then
-                            oRuleNodesInBF = BookingFile.PNRInXML.SelectNodes("//PNRBFRetrieve[" & rulesXPath & "]")
-                        End If
+                        oRuleNodesInBF = BookingFile.PNRInXML.SelectNodes("//PNRBFRetrieve[" & rulesXPath & "]")
                     Catch ex As Exception
                         Dim xpathmsg As New StringBuilder()
                         xpathmsg.AppendFormat("There has been an XPath issue trying to match Rule Name: {0}{1}Please have an administrator check the rule logic{1}", ruleMatched, Environment.NewLine)
