@@ -101,17 +101,19 @@ Public Class JobTests
         Assert.Equal("AirSeg[@HoursToNextFlight [. <  2 ]]", r.AlertArray(1).XPath)
     End Sub
 
-    ' O5, its Invoke half: the terminal's booking, outside API mode.
+    ' O5, its Invoke half as invokePNRWatcher calls it (COM form): the terminal's booking, outside
+    ' API mode; the terminal's window is active while it has a session, so the entry is cancelled.
     <Fact>
     Public Sub TerminalInvokeReadsTheHostBooking()
         Environment.SetEnvironmentVariable("HOST_BOOKING_FILE", Path.Combine(SampleDir, "booking.xml"))
         Dim watcher As New BFRetrievedActions()
         Assert.True(watcher.isTrigger("ER"))
         Dim r As ActionResults = MainProcessing.Invoke(String.Empty)
-        Assert.Equal(SampleAlerts, Texts(r.AlertArray))
+        Assert.Equal(SampleAlerts.Concat({"Cryptic entries containing ER cancelled"}), Texts(r.AlertArray))
         Assert.Equal("Form of payment?#?F-{0}", r.TEPromptArray.Single().ActionArgs)
-        Assert.False(watcher.cancelTransmit)
-        ' Stop Cryptic Entry needs the terminal window, or Smartpoint mode.
+        Assert.True(watcher.cancelTransmit)
+        ' Smartpoint mode tests the recent commands without the terminal window.
+        watcher.resetAuthentication()
         watcher.SetSmartPointModeOn("A")
         Assert.True(watcher.isTrigger("ER"))
         Assert.Equal("Cryptic entries containing ER cancelled", MainProcessing.Invoke(String.Empty).AlertArray.Last().Arguments)
