@@ -7,7 +7,6 @@ using Travelport.Smartpoint.Helpers.UI;
 
 namespace Travelport.Smartpoint.Helpers.Core
 {
-#pragma warning disable CS0067 // events a plug-in subscribes to that nothing here raises
     public class CoreHelper
     {
         public static CoreHelper Instance { get; } = new CoreHelper();
@@ -35,12 +34,21 @@ namespace Travelport.Smartpoint.Helpers.Core
             OnUserSignedOn?.Invoke(this, new CoreHelperEventArgs());
         }
 
+        public void RaiseUserEmulated()
+        {
+            OnUserEmulated?.Invoke(this, new CoreHelperEventArgs());
+        }
+
         public void RaiseWorkareaChanged()
         {
             OnWorkareaChanged?.Invoke(this, new CoreHelperEventArgs());
         }
+
+        public void RaiseReceiveResponseInTE()
+        {
+            OnReceiveResponseInTE?.Invoke(this, new CoreHelperEventArgs());
+        }
     }
-#pragma warning restore CS0067
 
     public class CoreHelperEventArgs : EventArgs
     {

@@ -9,7 +9,6 @@ using Travelport.Smartpoint.Helpers;
 
 namespace Travelport.Smartpoint.Helpers.UI
 {
-#pragma warning disable CS0067 // events a plug-in subscribes to that nothing here raises
     public class UIHelper
     {
         public static UIHelper Instance { get; } = new UIHelper();
@@ -19,6 +18,16 @@ namespace Travelport.Smartpoint.Helpers.UI
 
         public event EventHandler<TerminalConnectionChangedArgs> OnTerminalConnectionChanged;
         public event EventHandler<EventArgs> OnTerminalWindowActivated;
+
+        public void RaiseTerminalConnectionChanged()
+        {
+            OnTerminalConnectionChanged?.Invoke(this, new TerminalConnectionChangedArgs());
+        }
+
+        public void RaiseTerminalWindowActivated()
+        {
+            OnTerminalWindowActivated?.Invoke(this, EventArgs.Empty);
+        }
 
         public void ClearTextAfterActiveSOM(TEControl control)
         {
@@ -55,8 +64,12 @@ namespace Travelport.Smartpoint.Helpers.UI
     public class SmartpointWindow
     {
         public event CancelEventHandler Closing;
+
+        public void RaiseClosing()
+        {
+            Closing?.Invoke(this, new CancelEventArgs());
+        }
     }
-#pragma warning restore CS0067
 
     public class TerminalConnectionChangedArgs : EventArgs
     {

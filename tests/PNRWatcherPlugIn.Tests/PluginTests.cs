@@ -91,15 +91,22 @@ public class PluginTests : IClassFixture<HostFixture>
         File.WriteAllText(file, "old connection");
         new PNRWatcher().Execute();
         Assert.False(File.Exists(file));
+        // And when the main window closes.
+        File.WriteAllText(file, "old connection");
+        UIHelper.Instance.SmartpointWindows[0].RaiseClosing();
+        Assert.False(File.Exists(file));
     }
 
     [Fact]
-    public void SignOnLoadsTheUsersTriggers()
+    public void SignOnAndEmulationLoadTheUsersTriggers()
     {
         SignOn("ZZ2");
         Assert.Equal(new[] { "QEB" }, Triggers());
         SignOn("ZZ1");
         Assert.Equal(new[] { "ER", "TTN" }, Triggers());
+        Area.SignOnIdentifier = "ZZ2";
+        CoreHelper.Instance.RaiseUserEmulated();
+        Assert.Equal(new[] { "QEB" }, Triggers());
     }
 
     [Fact]
