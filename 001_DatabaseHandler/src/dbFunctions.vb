@@ -60,9 +60,9 @@ Public Class dbFunctions
                 Dim isCacheMode As XmlNode
                 isCacheMode = config.SelectSingleNode("//PNRWatcher/CacheMode")
                 ' Cache mode is on only when the text is exactly "true". The minutes come from the
-                ' Minutes attribute, so Minutes="15" gives a 15-minute span.
+                ' Minutes attribute, so Minutes="15" gives a 15-minute span; without it the span stays.
                 If Not isCacheMode Is Nothing AndAlso isCacheMode.InnerText = "true" Then
-                    Dim _cacheMode As String = isCacheMode.SelectSingleNode("@Minutes").InnerText
+                    Dim _cacheMode As String = isCacheMode.SelectSingleNode("@Minutes")?.InnerText
                     If Not String.IsNullOrEmpty(_cacheMode) Then
                         CacheModeTimeSpan = TimeSpan.FromMinutes(CDbl(_cacheMode))
                     End If
@@ -203,9 +203,10 @@ Public Class dbFunctions
     ''' without using 'MySQL' or 'MSSQL' on a server somewhere.
     ''' </summary>
     Public Sub CheckAndUpdateDatabaseInternal(ByVal connectionPath As String)
+        Dim pnrWatcherDB As OleDb.OleDbConnection = Nothing
         Try
             Dim allTables As New List(Of String)
-            Dim pnrWatcherDB As New OleDb.OleDbConnection(String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0}", connectionPath))
+            pnrWatcherDB = New OleDb.OleDbConnection(String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0}", connectionPath))
             pnrWatcherDB.Open()
 
             ' The restrictions are catalog, schema, table name and type. Passing "TABLE" leaves
@@ -241,6 +242,9 @@ Public Class dbFunctions
 
         Catch ex As Exception
             ' Do nothing.  Nothing we can do.  They'll get the error on Login anyway...
+        Finally
+            ' A failed schema command must not leave the database open.
+            If pnrWatcherDB IsNot Nothing Then pnrWatcherDB.Close()
         End Try
 
     End Sub
