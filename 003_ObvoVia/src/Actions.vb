@@ -253,6 +253,8 @@ Public Class Actions
                 End If
             End If
         Loop While inputList.Count <> numFields
+        inputBox.Dispose()
+        label.Font.Dispose()
 
         Return result
     End Function
@@ -619,6 +621,8 @@ Public Class Actions
         ' This is read whatever the result, and the caller uses it only on OK. SelectedValue is
         ' the optionValue of the chosen entry.
         input = inputComboBox.SelectedValue
+        selectionBox.Dispose()
+        label.Font.Dispose()
         Return result
 
     End Function

@@ -14,6 +14,7 @@ Public Class NavWebServices
     ''' and shared by every caller.
     ''' </summary>
     Private Shared Property _countryCodeFromIATACode As Dictionary(Of String, String)
+    Private Shared ReadOnly countryCodeLock As New Object
 
     ''' <summary>
     ''' This method calls the SOA service to get the Country code based on IATA Code.
@@ -28,20 +29,23 @@ Public Class NavWebServices
             Return String.Empty
         End If
 
-        If _countryCodeFromIATACode Is Nothing Then
-            _countryCodeFromIATACode = New Dictionary(Of String, String)
-        End If
+        ' One caller at a time looks up and fills the shared cache.
+        SyncLock countryCodeLock
+            If _countryCodeFromIATACode Is Nothing Then
+                _countryCodeFromIATACode = New Dictionary(Of String, String)
+            End If
 
-        ' Keys use the default case-sensitive comparer, so "bom" and "BOM" are looked up and
-        ' cached separately.
-        If (_countryCodeFromIATACode.ContainsKey(IATACode)) Then
-            Return _countryCodeFromIATACode(IATACode)
-        End If
+            ' Keys use the default case-sensitive comparer, so "bom" and "BOM" are looked up and
+            ' cached separately.
+            If (_countryCodeFromIATACode.ContainsKey(IATACode)) Then
+                Return _countryCodeFromIATACode(IATACode)
+            End If
 
-        Dim complimentaryIATAInfo As IATAInfoRespDto = Pelvirio.ApplicationFramework.Shared.WebApiServices.Decoders.GetIATAInfoFromIATACode(IATACode)
-        ' Once stored, the result is served from the cache for the life of the process.
-        _countryCodeFromIATACode.Add(IATACode, complimentaryIATAInfo.CountryCodeTwoLetter)
-        Return complimentaryIATAInfo.CountryCodeTwoLetter
+            Dim complimentaryIATAInfo As IATAInfoRespDto = Pelvirio.ApplicationFramework.Shared.WebApiServices.Decoders.GetIATAInfoFromIATACode(IATACode)
+            ' Once stored, the result is served from the cache for the life of the process.
+            _countryCodeFromIATACode.Add(IATACode, complimentaryIATAInfo.CountryCodeTwoLetter)
+            Return complimentaryIATAInfo.CountryCodeTwoLetter
+        End SyncLock
 
     End Function
 

@@ -62,7 +62,6 @@ Public Class PelvirioSettings
 
     Public Shared Property SplitHeight() As Integer
         Get
-            ' SplitWidth is empty in a new file, so its getter throws until a value has been set.
             Return settingsFile.SelectSingleNode("//SplitHeight").InnerText
         End Get
         Set(ByVal Value As Integer)
@@ -144,7 +143,7 @@ Public Class PelvirioSettings
 
     ''' <summary>
     ''' Creates the Pelvirio folder if needed, then loads the defaults and saves them at once.
-    ''' Defaults: a 500×500 window at (50,50), split height 150, minimum width 350.
+    ''' Defaults: a 500×500 window at (50,50), split height 150, split width 0, minimum width 350.
     ''' </summary>
     Public Shared Sub CreateNewSettingsFile()
         Dim pelvirioDir As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Pelvirio")
@@ -155,7 +154,7 @@ Public Class PelvirioSettings
         theXML.Append("<ScreenHeight>500</ScreenHeight>")
         theXML.Append("<ScreenWidth>500</ScreenWidth>")
         theXML.Append("<SplitHeight>150</SplitHeight>")
-        theXML.Append("<SplitWidth></SplitWidth>")
+        theXML.Append("<SplitWidth>0</SplitWidth>")
         theXML.Append("<ScreenX>50</ScreenX>")
         theXML.Append("<ScreenY>50</ScreenY>")
         theXML.Append("<MinWidth>350</MinWidth>")

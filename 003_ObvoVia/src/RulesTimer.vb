@@ -72,6 +72,7 @@ Public Class RulesTimer
     ''' </summary>
     ''' <remarks>Clears the Rulings Cache Timer</remarks>
     Protected Friend Shared Sub CleanUp()
+        If cacheTimer IsNot Nothing Then cacheTimer.Stop()
         cacheTimer = Nothing
         ' Back at zero, getRules clears the cache after each use until SetUpRulesTimer runs with a
         ' new interval.

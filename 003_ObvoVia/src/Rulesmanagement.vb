@@ -57,8 +57,10 @@ Public Class RulesManagement
                 Dim strQuery As String = String.Format(QUERY_PART, currentUser, DateTime.Now.ToString("yyyy-MM-dd"))
 
                 Dim rulesOnly As DataSet = dbHandler.getDataFromDB(strQuery, "rules", Nothing, Globals.InAPIMode)
+                ' A failed query counts as no local rules, so the head-office rules still run.
                 If rulesOnly Is Nothing Then
                     Globals.DataBaseCommsError = True
+                    rulesOnly = New DataSet
                 End If
 
                 ' Find all Global rules where there is no owner
@@ -146,9 +148,9 @@ Public Class RulesManagement
                             Dim NameOfTable As String = tableMatch.Groups("Name").Value
 
                             ' allTables was cleared when this rebuild began, so the lookup tables
-                            ' are read once per rebuild. An unknown table name yields Nothing, and
-                            ' the reference is left in the xpath.
-                            Dim expressionInTable As String = TableManagement.allTables.Tables("lookUpTables").AsEnumerable().Where(Function(db) db.ItemArray(0) = NameOfTable).Select(Function(db) db.ItemArray(1)).FirstOrDefault()
+                            ' are read once per rebuild. An unknown table name, or a failed read of
+                            ' the tables, yields Nothing, and the reference is left in the xpath.
+                            Dim expressionInTable As String = TableManagement.allTables?.Tables("lookUpTables").AsEnumerable().Where(Function(db) db.ItemArray(0) = NameOfTable).Select(Function(db) db.ItemArray(1)).FirstOrDefault()
                             If Not String.IsNullOrEmpty(expressionInTable) Then
                                 Dim newXpath As New StringBuilder
                                 ' Entries are split on every comma, so a single value cannot
@@ -260,6 +262,8 @@ Public Class RulesManagement
                 End If
             Next
 
+            ' No trigger fits the last command, so no rule applies
+            If RulingsXPath.ToString = "rules[" Then Return "NoRules"
             ' get rid of and last dangling " or "
             RulingsXPath.Remove(RulingsXPath.Length - 4, 4)
             ' Close off the query section with a ]

@@ -64,7 +64,7 @@ Public Class StatementsManagement
         Try
             ' A statement counts as present only when area, trigger, rule name and the full text
             ' all match. The same text under another rule or trigger counts as new.
-            Dim strXpath As String = String.Format("/statements/area[@name='{0}']/matchedstatement[@triggerUsed='{1}' and @ruleName='{2}' and .='{3}']", Globals.CurrentAAA, triggerUsed, ruleName, xpath)
+            Dim strXpath As String = String.Format("/statements/area[@name='{0}']/matchedstatement[@triggerUsed={1} and @ruleName={2} and .={3}]", Globals.CurrentAAA, XPathLiteral(triggerUsed), XPathLiteral(ruleName), XPathLiteral(xpath))
             existingNodeList = StatementsXML.SelectNodes(strXpath)
             If existingNodeList.Count = 0 Then
                 Return True
@@ -79,10 +79,21 @@ Public Class StatementsManagement
     End Function
 
     ''' <summary>
+    ''' The value as an XPath string literal, quoted with whichever quote it lacks, or joined with
+    ''' concat() when it holds both.
+    ''' </summary>
+    Private Shared Function XPathLiteral(value As String) As String
+        value = If(value, String.Empty)
+        If Not value.Contains("'") Then Return String.Format("'{0}'", value)
+        If Not value.Contains("""") Then Return String.Format("""{0}""", value)
+        Return String.Format("concat('{0}')", value.Replace("'", "',""'"",'"))
+    End Function
+
+    ''' <summary>
     ''' Function to add the required watching criteria used by the XPATH to find XML statements to the Alert Window to monitor these statements if they exist
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Friend Shared Sub addToMatchedStatementsDoc(xpath As String, triggerUsed As String, ruleName As String)
+    Protected Friend Shared Sub addToMatchedStatementsDoc(xpath As String, triggerUsed As String, ruleName As String, Optional retry As Boolean = True)
         Try
 
             Dim newNode As XmlElement = StatementsXML.CreateElement("matchedstatement")
@@ -93,16 +104,23 @@ Public Class StatementsManagement
             newrulenameAttrib.InnerText = ruleName
             newNode.Attributes.Append(newCriteriaAttrib)
             newNode.Attributes.Append(newrulenameAttrib)
-            ' The area must already exist. If it does not, the catch rebuilds the file with empty
-            ' default areas and adds the statement again.
-            StatementsXML.SelectSingleNode(String.Format("//area[@name='{0}']", Globals.CurrentAAA)).AppendChild(newNode)
+            ' A work area that the document lacks is added to it.
+            Dim areaNode As XmlElement = StatementsXML.SelectSingleNode(String.Format("//area[@name='{0}']", Globals.CurrentAAA))
+            If areaNode Is Nothing Then
+                areaNode = StatementsXML.DocumentElement.AppendChild(StatementsXML.CreateElement("area"))
+                areaNode.SetAttribute("name", Globals.CurrentAAA)
+            End If
+            areaNode.AppendChild(newNode)
             StatementsXML.Save(StatementsPath)
 
         Catch
             'If the Document is badly Badly Formed then we will delete it and re create it!
-            createNewStatementsDoc()
-            ' The rebuilt document has lost all earlier entries, so only this statement remains.
-            addToMatchedStatementsDoc(xpath, triggerUsed, ruleName)
+            ' It is tried once more; a second failure leaves the statement unrecorded.
+            If retry Then
+                createNewStatementsDoc()
+                ' The rebuilt document has lost all earlier entries, so only this statement remains.
+                addToMatchedStatementsDoc(xpath, triggerUsed, ruleName, False)
+            End If
         End Try
 
     End Sub
@@ -118,9 +136,9 @@ Public Class StatementsManagement
             ' Reset the Bookingfile so everything reverts back to defaults
             BookingFile.PNRInXML = New XmlDocument
             If File.Exists(StatementsPath) Then
-                ' Works on a separate copy loaded from disk, so StatementsXML in memory is not
-                ' changed here.
-                Dim StatementDoc As New XmlDocument()
+                ' StatementsXML itself is loaded from disk and cleared, so a later save keeps the
+                ' clearing.
+                Dim StatementDoc As XmlDocument = StatementsXML
                 StatementDoc.Load(StatementsPath)
 
                 ' Remove all previously listed Statements from the existing Alert Doc

@@ -58,7 +58,7 @@ Public Class TriggerManagement
 
     ''' <summary>
     ''' alreadyDoingThis stops a second load from starting while one is running. It is cleared on
-    ''' the early exit and again after the load.
+    ''' the early exit, after the load and when the load fails.
     ''' </summary>
     Protected Friend Shared Sub setUpTriggers(refreshBooking As Boolean, externalBookingFile As String)
         Try
@@ -86,7 +86,7 @@ Public Class TriggerManagement
             End If
 
         Catch ex As Exception
-
+            alreadyDoingThis = False
         End Try
     End Sub
 
@@ -110,7 +110,7 @@ Public Class TriggerManagement
 
 
         Catch ex As Exception
-
+            alreadyDoingThis = False
         End Try
     End Sub
 
@@ -194,14 +194,14 @@ Public Class TriggerManagement
     ' Some triggers have /($TABLENAME$)/ in them, we want to translate these into a regular expression which can be used for trigger matching
     Public Shared Function DecipherTablesInEntryTrigger(trigger As String) As String
         ' Each ($NAME$) is looked up in lookUpTables, with the name in column 0 and a comma list
-        ' in column 1. An unknown name or empty list leaves the placeholder as it is. A table
-        ' holding "AB,C.D" turns ($X$) into (AB|C\.D).
+        ' in column 1. An unknown name, an empty list or a failed read of the tables leaves the
+        ' placeholder as it is. A table holding "AB,C.D" turns ($X$) into (AB|C\.D).
         Dim TableTriggers As MatchCollection = Regex.Matches(trigger, "\(\$(?<TableName>[A-z0-9]*)\$\)") ' Regex magic to extract the tableName from ($TABLENAME$)
         If TableTriggers.Count > 0 Then
             For Each TableTrigger As Match In TableTriggers
 
                 Dim tableName As String = TableTrigger.Groups("TableName").Value
-                Dim TableData As String = TableManagement.allTables.Tables("lookUpTables").AsEnumerable().Where(Function(row) row.ItemArray(0) = tableName).Select(Function(db) db.ItemArray(1)).FirstOrDefault()
+                Dim TableData As String = TableManagement.allTables?.Tables("lookUpTables").AsEnumerable().Where(Function(row) row.ItemArray(0) = tableName).Select(Function(db) db.ItemArray(1)).FirstOrDefault()
                 If Not String.IsNullOrEmpty(TableData) Then
                     Dim tableTriggerString As New StringBuilder("(")
                     Dim AllTermsArray() As String = TableData.Split(",")

@@ -14,8 +14,8 @@ Public Class WPFAlertScreen
 
     Private Sub Window_KeyDown(sender As Object, e As Input.KeyEventArgs)
         ' Modifiers must equal Alt exactly, so Ctrl+Alt+C or Shift+Alt+C does not close the
-        ' window.
-        If e.Key = Input.Key.C And Input.Keyboard.Modifiers = Input.ModifierKeys.Alt Then Close()
+        ' window. With Alt held the key comes as SystemKey.
+        If e.SystemKey = Input.Key.C And Input.Keyboard.Modifiers = Input.ModifierKeys.Alt Then Close()
     End Sub
 
     Public Sub New()
@@ -61,7 +61,7 @@ Public Class WPFAlertScreen
             PelvirioSettings.MinWidth = CInt(MinWidth)
             PelvirioSettings.ScreenHeight = CInt(Height)
             PelvirioSettings.ScreenWidth = CInt(Width)
-            PelvirioSettings.SplitHeight = CInt(actionsRow.Height.Value)
+            PelvirioSettings.SplitHeight = CInt(actionsRow.ActualHeight)
             PelvirioSettings.Save()
         Catch ex As Exception
 
