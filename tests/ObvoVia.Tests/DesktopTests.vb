@@ -136,7 +136,10 @@ Public Class DesktopTests
             saved.Load(file)
             Assert.Equal("450,400,100,360,300", String.Join(",", {"ScreenWidth", "ScreenHeight", "SplitHeight", "MinWidth", "MinHeight"}.Select(Function(n) saved.SelectSingleNode("//" & n).InnerText)))
             Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", altC))
-            Assert.Equal({"{Width=420, Height=400} 100 {Width=360, Height=300}", "{Width=450, Height=400} 100 {Width=360, Height=300}"}, seen)
+            ' With no file yet, the default size and split are written and applied.
+            IO.File.Delete(file)
+            Drive(Function() New Alt_Form().ShowDialog(), Dialog("PNR Watcher", altC))
+            Assert.Equal({"{Width=420, Height=400} 100 {Width=360, Height=300}", "{Width=450, Height=400} 100 {Width=360, Height=300}", "{Width=500, Height=500} 150 {Width=360, Height=300}"}, seen)
         Finally
             loc.SetValue(Nothing, old)
             IO.File.Delete(file)

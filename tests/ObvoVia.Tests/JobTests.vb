@@ -15,12 +15,25 @@ Public Class JobTests
     Public Sub LoadsTriggersForTheUserAndPcc()
         Dim stranger As New BFRetrievedActions(Booking(Sub(d) d.SelectSingleNode("//AgntID").InnerText = "ZZ99"), True)
         Assert.False(stranger.isTrigger("ER"))
+        ' A load that fails (a booking without agents) does not hold back the next one.
+        Dim noAgent As String = Booking(Sub(d)
+                                            For Each agent As XmlNode In d.SelectNodes("//AgntID")
+                                                agent.ParentNode.RemoveChild(agent)
+                                            Next
+                                        End Sub)
+        Assert.False(New BFRetrievedActions(noAgent, True).isTrigger("ER"))
 
         AddRule("Queue check", "GenPNRInfo", "QEB;", "Display Alert", "HQ rule", file:=MakeDb(DataDir, "HQPNRWatcher.mdb", sample:=False))
         Dim api As New BFRetrievedActions(Booking(), True)
         Assert.True(api.isTrigger("ER"))
         Assert.False(api.isTrigger("ET"))
         Assert.Equal({"HQ rule"}, Texts(api.invokePNRWatcherFromAPI("QEB", Booking()).AlertArray))
+        api.HandleSONOrEmulationSmartpoint("CD34", "B")
+        Assert.True(api.isTrigger("ET"))
+        ' Likewise for a sign-on while config.xml cannot be read.
+        DatabaseHandler.dbFunctions.ConfigLocation = Path.Combine(Dir, "missing.xml")
+        api.HandleSONOrEmulationSmartpoint("CD34", "B")
+        WriteConfig("")
         api.HandleSONOrEmulationSmartpoint("CD34", "B")
         Assert.True(api.isTrigger("ET"))
 
@@ -159,6 +172,24 @@ Public Class JobTests
         Assert.Equal("US", NavWebServices.GetCountryCodeWebApi("JFK"))
         Assert.Equal("", NavWebServices.GetCountryCodeWebApi("QQQ"))
         Assert.Equal("", NavWebServices.GetCountryCodeWebApi(""))
+        ' Two callers at once on each code not yet cached both get the answer.
+        Dim failures As New Concurrent.ConcurrentQueue(Of Exception)
+        Using gate As New Barrier(2)
+            Dim lookUp As ThreadStart = Sub()
+                                            For i As Integer = 1 To 2000
+                                                gate.SignalAndWait()
+                                                Try
+                                                    Assert.Equal("", NavWebServices.GetCountryCodeWebApi("R" & i))
+                                                Catch ex As Exception
+                                                    failures.Enqueue(ex)
+                                                End Try
+                                            Next
+                                        End Sub
+            Dim callers As Thread() = {New Thread(lookUp), New Thread(lookUp)}
+            Array.ForEach(callers, Sub(t) t.Start())
+            Array.ForEach(callers, Sub(t) t.Join())
+        End Using
+        Assert.Empty(failures)
         AddRule("Into France", "AirSeg/EndAirp[@Country = ""FR""]", "ER;", "Display Alert", "France")
         AddRule("Into the USA", "AirSeg/EndAirp[@Country = ""US""]", "ER;", "Display Alert", "USA")
         Assert.Equal("USA", Run("ER").AlertArray.Last().Arguments)

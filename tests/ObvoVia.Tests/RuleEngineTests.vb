@@ -51,10 +51,12 @@ Public Class RuleEngineTests
         Assert.StartsWith("Invalid Rule Logic: There has been an XPath issue trying to match Rule Name: Bad", bad.Arguments)
     End Sub
 
-    ' A non-persistent rule fires once per trigger and work area, kept in the statements file.
+    ' A non-persistent rule fires once per trigger and work area, kept in the statements file;
+    ' quotes in its name or xpath, and an area the file lacks, are kept the same way.
     <Fact>
     Public Sub NonPersistentRulesFireOncePerArea()
         AddRule("Once", "AirSeg", "ER;", "Display Alert", "Once", persistent:=False)
+        AddRule("Agent's once", "AirSeg[. != ""'""]", "ER;", "Display Alert", "Quoted", persistent:=False)
         Assert.Contains("Once", Texts(Run("ER").AlertArray))
         Dim statements As New XmlDocument()
         statements.Load(StatementsFile)
@@ -62,6 +64,7 @@ Public Class RuleEngineTests
         Assert.Equal({"AirSeg", "ER;", "Once"}, {kept.InnerText, kept.GetAttribute("triggerUsed"), kept.GetAttribute("ruleName")})
         Dim again As String() = Texts(Run("ER").AlertArray)
         Assert.DoesNotContain("Once", again)
+        Assert.DoesNotContain("Quoted", again)
         Assert.Contains("Travel to the USA: check the ESTA", again)
         Dim areaB As String = Booking(Sub(d)
                                           For Each active As XmlNode In d.SelectNodes("//ActiveInd")
@@ -69,6 +72,10 @@ Public Class RuleEngineTests
                                           Next
                                       End Sub)
         Assert.Contains("Once", Texts(Run("ER", areaB).AlertArray))
+        Dim areaF As String = Booking(Sub(d) d.SelectSingleNode("//AAAAreaInfo[ActiveInd='Y']/AAAArea").InnerText = "F")
+        Assert.Contains("Once", Texts(Run("ER", areaF).AlertArray))
+        Assert.DoesNotContain("Once", Texts(Run("ER", areaF).AlertArray))
+        Assert.DoesNotContain("Once", Texts(Run("ER").AlertArray))
     End Sub
 
     ' In API mode actions are handed back, not carried out, and give no notices.
@@ -106,6 +113,25 @@ Public Class RuleEngineTests
         Assert.Equal(If(cancels, {"Cryptic entries containing " & command & " cancelled"}, {}), Texts(r.StopCrypticArray))
     End Sub
 
+    ' Lookup tables that cannot be read leave ($TABLE$) as it is; the other triggers still load.
+    <Fact>
+    Public Sub UnreadableLookupTablesLeaveThePlaceholders()
+        Sql(Db, "DROP TABLE lookUpTables")
+        AddRule("Table", "AirSeg", "/^TK($TKTYPES$)/;XI;", "Display Alert", "Table")
+        Assert.Equal({"Table"}, Texts(Run("XI").AlertArray))
+    End Sub
+
+    ' An entry that none of the triggers loaded for the booking's agency fits runs no rule.
+    <Fact>
+    Public Sub EntryNoLoadedTriggerFitsRunsNoRule()
+        Sql(MakeDb(Directory.CreateDirectory(Path.Combine(DataDir, "ABC")).FullName), "DELETE FROM rules")
+        Globals.ValidPCCs.Add("ABC")
+        Dim watcher As New BFRetrievedActions(Booking(), True)
+        Dim r As ActionResults = watcher.invokePNRWatcherFromAPI("ER", Booking(Sub(d) d.SelectSingleNode("//CurAgncyPCC").InnerText = "ABC"))
+        Assert.Empty(r.AlertArray)
+        Assert.Empty(r.ExceptionArray)
+    End Sub
+
     <Fact>
     Public Sub UnreadableDatabaseGivesCommsIssue()
         Const Issue As String = "DATABASE COMMS ISSUE - UNABLE TO COMMUNICATE WITH PNRWATCHER"
@@ -114,7 +140,7 @@ Public Class RuleEngineTests
         File.WriteAllText(Db, "not a database")
         Dim r As ActionResults = watcher.invokePNRWatcherFromAPI("ER", bf)
         Assert.Empty(r.AlertArray)
-        Assert.Equal(Issue, r.ExceptionArray.Last().Arguments)
+        Assert.Equal({Issue}, Texts(r.ExceptionArray))
         Assert.Equal({Issue}, Texts(watcher.invokePNRWatcherFromAPI("XI", bf).ExceptionArray))
     End Sub
 End Class
