@@ -262,7 +262,7 @@ Public Class RulesManagement
                 End If
             Next
 
-            ' No trigger fits the last command, so no rule applies
+            ' No trigger fits the last command, so no rule applies.
             If RulingsXPath.ToString = "rules[" Then Return "NoRules"
             ' get rid of and last dangling " or "
             RulingsXPath.Remove(RulingsXPath.Length - 4, 4)
