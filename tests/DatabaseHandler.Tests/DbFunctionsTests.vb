@@ -6,7 +6,7 @@ Imports OleDb
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The jobs of dbFunctions (D1-D5) on databases made from 001_DatabaseHandler/schema.sql in a temp folder,
+''' The jobs of dbFunctions on databases made from 001_DatabaseHandler/schema.sql in a temp folder,
 ''' with the queries 003_ObvoVia sends, copied as they stand.
 ''' </summary>
 Public Class DbFunctionsTests

@@ -10,7 +10,7 @@ Public Class JobTests
 
     Private Shared ReadOnly SampleAlerts As String() = {"Travel to the USA: check the ESTA", "Connection under 2 hours"}
 
-    ' O1: triggers of the signed-on user (Users) and PCC, local and head-office, from each way in.
+    ' Triggers of the signed-on user (Users) and PCC, local and head-office, from each way in.
     <Fact>
     Public Sub LoadsTriggersForTheUserAndPcc()
         Dim stranger As New BFRetrievedActions(Booking(Sub(d) d.SelectSingleNode("//AgntID").InnerText = "ZZ99"), True)
@@ -49,7 +49,7 @@ Public Class JobTests
         Assert.True(com.isTrigger("QEB"))
     End Sub
 
-    ' O1: a booking of another agency brings that agency's triggers, from its PCC folder's database.
+    ' A booking of another agency brings that agency's triggers, from its PCC folder's database.
     <Fact>
     Public Sub AnotherAgencysBookingLoadsItsTriggers()
         AddRule("Other agency", "AirSeg", "XI;", "Display Alert", "ABC rule", file:=MakeDb(Directory.CreateDirectory(Path.Combine(DataDir, "ABC")).FullName))
@@ -61,7 +61,7 @@ Public Class JobTests
         Assert.Equal({"ABC rule"}, Texts(watcher.invokePNRWatcherFromAPI("XI", abc).AlertArray))
     End Sub
 
-    ' O1: the rule cache lives as long as config.xml's CacheMode says, else one run.
+    ' The rule cache lives as long as config.xml's CacheMode says, else one run.
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
@@ -75,7 +75,6 @@ Public Class JobTests
         Assert.Equal(If(cacheMode, SampleAlerts(1), "Changed"), watcher.invokePNRWatcherFromAPI("ER", bf).AlertArray(1).Arguments)
     End Sub
 
-    ' O2
     <Fact>
     Public Sub TriggerFlagsAndCancelTransmit()
         Dim bf As String = Booking()
@@ -94,7 +93,7 @@ Public Class JobTests
         Assert.False(watcher.isTrigger("XI"))
     End Sub
 
-    ' O4 with the example's sample rules: alerts, entries, prompt and cancellation.
+    ' The example's sample rules: alerts, entries, prompt and cancellation.
     <Fact>
     Public Sub ApiRunGivesTheSampleRulesResults()
         Dim r As ActionResults = Run("ER")
@@ -114,7 +113,7 @@ Public Class JobTests
         Assert.Equal("AirSeg[@HoursToNextFlight [. <  2 ]]", r.AlertArray(1).XPath)
     End Sub
 
-    ' O5, its Invoke half as invokePNRWatcher calls it (COM form): the terminal's booking, outside
+    ' invokePNRWatcher's Invoke half, called as it calls it (COM form): the terminal's booking, outside
     ' API mode; the terminal's window is active while it has a session, so the entry is cancelled.
     <Fact>
     Public Sub TerminalInvokeReadsTheHostBooking()
@@ -133,7 +132,6 @@ Public Class JobTests
         Assert.True(watcher.cancelTransmit)
     End Sub
 
-    ' O9
     <Fact>
     Public Sub CloseClearsTheSharedState()
         Dim bf As String = Booking()
@@ -146,7 +144,7 @@ Public Class JobTests
         Assert.Equal(SampleAlerts, Texts(Run("ER").AlertArray))
     End Sub
 
-    ' O10: the stand-in of the licence server refuses, so a user's run gives nothing.
+    ' The stand-in of the licence server refuses, so a user's run gives nothing.
     <Fact>
     Public Sub LicenceRefusalGivesNoResults()
         Globals.ValidPCCs.Clear()
@@ -166,7 +164,7 @@ Public Class JobTests
         Assert.Equal("", version)
     End Sub
 
-    ' O11, and the countries a rule naming Country sees on the airports.
+    ' Country codes from IATA codes, and the countries a rule naming Country sees on the airports.
     <Fact>
     Public Sub CountryCodesFromIataCodes()
         Assert.Equal("US", NavWebServices.GetCountryCodeWebApi("JFK"))
@@ -195,7 +193,6 @@ Public Class JobTests
         Assert.Equal("USA", Run("ER").AlertArray.Last().Arguments)
     End Sub
 
-    ' O15
     <Fact>
     Public Sub TimerResultsAppendBesideTheConfig()
         Utils.SaveTimerResults()
@@ -203,7 +200,7 @@ Public Class JobTests
         Assert.Equal(2, File.ReadAllLines(Path.Combine(Dir, "pnrwatchertimings.xml")).Count(Function(line) line.StartsWith("<timing ")))
     End Sub
 
-    ' O17, filled from a run as an API caller fills it.
+    ' ResultInfoForAPI, filled from a run as an API caller fills it.
     <Fact>
     Public Sub FoundIssuesWhenAlertsOrCommands()
         Dim r As ActionResults = Run("ER")
@@ -214,7 +211,6 @@ Public Class JobTests
         Assert.True(New ResultInfoForAPI With {.AllAlertsAndActions = r.AlertArray}.PNRWatcherFoundIssues)
     End Sub
 
-    ' O18
     <Fact>
     Public Sub SubstitutesTodayCodes()
         Dim today As Date = Date.Now
@@ -228,7 +224,7 @@ Public Class JobTests
         Assert.Equal("*R", Actions.SubstituteCrypticEntryCodes("*R"))
     End Sub
 
-    ' O19: the booking as it came in, saved under the time.
+    ' XML Handoff: the booking as it came in, saved under the time.
     <Fact>
     Public Sub XmlHandoffSavesTheBooking()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Dir, "handoff")).FullName
