@@ -62,9 +62,9 @@ Public Class dbFunctions
                 ' Cache mode is on only when the text is exactly "true". The minutes come from the
                 ' Minutes attribute, so Minutes="15" gives a 15-minute span; without it the span stays.
                 If Not isCacheMode Is Nothing AndAlso isCacheMode.InnerText = "true" Then
-                    Dim _cacheMode As String = isCacheMode.SelectSingleNode("@Minutes")?.InnerText
-                    If Not String.IsNullOrEmpty(_cacheMode) Then
-                        CacheModeTimeSpan = TimeSpan.FromMinutes(CDbl(_cacheMode))
+                    Dim cacheMinutes As String = isCacheMode.SelectSingleNode("@Minutes")?.InnerText
+                    If Not String.IsNullOrEmpty(cacheMinutes) Then
+                        CacheModeTimeSpan = TimeSpan.FromMinutes(CDbl(cacheMinutes))
                     End If
                 End If
 
@@ -86,9 +86,9 @@ Public Class dbFunctions
                     ' With DBPath "C:\data" and PCC "ABC" this tests "C:\data\ABC\PNRWatcher.mdb",
                     ' falling back to "C:\data\PNRWatcher.mdb". An empty PCC gives the fallback
                     ' path itself.
-                    Dim pccFolderExists As String = System.IO.Path.Combine(System.IO.Path.Combine(IO.Path.GetDirectoryName(_dbPath), PCCFolderName), System.IO.Path.GetFileName(_dbPath))
-                    If IO.File.Exists(pccFolderExists) Then
-                        _connectionPath = pccFolderExists
+                    Dim pccFolderPath As String = System.IO.Path.Combine(System.IO.Path.Combine(IO.Path.GetDirectoryName(_dbPath), PCCFolderName), System.IO.Path.GetFileName(_dbPath))
+                    If IO.File.Exists(pccFolderPath) Then
+                        _connectionPath = pccFolderPath
                     Else
                         _connectionPath = _dbPath
                     End If
@@ -126,7 +126,7 @@ Public Class dbFunctions
             dbAdapter = New OleDb.OleDbDataAdapter(query, dbConnection)
             ' The builder must exist before Update so the adapter gets insert, update and delete
             ' commands generated from the select query.
-            Dim DbCommandBuilder As New OleDb.OleDbCommandBuilder(dbAdapter)
+            Dim commandBuilder As New OleDb.OleDbCommandBuilder(dbAdapter)
             dbAdapter.Update(dbDataSet, tablename)
         Catch ex As OleDb.OleDbException
             MessageBox.Show(String.Format("ERROR : Error with Database.{0}{1}", Environment.NewLine, ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
