@@ -18,10 +18,10 @@ namespace PNRWatcherPlugIn
         /// </summary>
         public static void SetConnectionName()
         {
-            var gbf = UIHelper.Instance.CurrentTEControl.Connection.CommunicationFactory as GalileoDesktopFactory;
-            if (gbf != null)
+            var galileoFactory = UIHelper.Instance.CurrentTEControl.Connection.CommunicationFactory as GalileoDesktopFactory;
+            if (galileoFactory != null)
             {
-                var connection = gbf.ConnectionName;
+                var connection = galileoFactory.ConnectionName;
                 // The file is rewritten only when the name differs from the last one remembered.
                 if (connection != _currentConnectionName)
                 {
