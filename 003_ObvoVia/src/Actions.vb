@@ -145,10 +145,10 @@ Public Class Actions
                     Dim splitInput = input.Split(",")
                     ' Fields are trimmed only here. The count check in the dialog splits the raw
                     ' text, so "LON, PAR" counts as two fields and is formatted as LON and PAR.
-                    Dim freezeSplitInput() = splitInput.Select(Function(str) str.Trim()).ToArray()
+                    Dim trimmedFields() = splitInput.Select(Function(str) str.Trim()).ToArray()
                     ' The String array is passed as the whole argument list, so field 0 fills {0},
                     ' field 1 fills {1}, and so on.
-                    Return String.Format(question, freezeSplitInput)
+                    Return String.Format(question, trimmedFields)
                 End If
             Else
                 Return String.Empty
@@ -160,9 +160,9 @@ Public Class Actions
         End Try
     End Function
 
-    Private Shared Function ShowInputDialog(ByRef input As String, question As String, numFields As Integer, inputPatten As String) As DialogResult
+    Private Shared Function ShowInputDialog(ByRef input As String, question As String, numFields As Integer, inputPattern As String) As DialogResult
 
-        Dim questionLines As List(Of String) = SplitLonqAndMultiLineQuestions(question, 85)
+        Dim questionLines As List(Of String) = SplitLongAndMultiLineQuestions(question, 85)
 
         Dim inputBox As New Form()
         inputBox.FormBorderStyle = FormBorderStyle.FixedDialog
@@ -240,7 +240,7 @@ Public Class Actions
             Else
                 ' IsMatch is not anchored, so the pattern only has to match part of the text
                 ' unless it carries ^ and $ itself.
-                If String.IsNullOrEmpty(inputPatten) OrElse Regex.IsMatch(textBox.Text, inputPatten) Then
+                If String.IsNullOrEmpty(inputPattern) OrElse Regex.IsMatch(textBox.Text, inputPattern) Then
                     inputList = textBox.Text.Split(",")
                     ' A trailing comma adds an empty field, so "A,B," counts as three.
                     If inputList.Count <> numFields Then
@@ -367,15 +367,15 @@ Public Class Actions
 #End Region
 
 
-    Private Shared Function ShowInputDialog_Old(ByRef input As String, question As String, numFields As Integer, inputPatten As String) As DialogResult
+    Private Shared Function ShowInputDialog_Old(ByRef input As String, question As String, numFields As Integer, inputPattern As String) As DialogResult
         ' The label is sized for 85 characters per line and 16 pixels per extra line, so 200
         ' characters give 3 lines and a 55-pixel label.
         Dim lineCount As Short = Math.Ceiling(question.Length / 85)
         Dim labelHeight As Short = 23 + ((lineCount - 1) * 16)
         Dim textBoxPos As Short = labelHeight + 5
         Dim instLabelPos As Short = textBoxPos + 28
-        Dim cansButtonPos As Short = instLabelPos + 28
-        Dim formHeight As Short = cansButtonPos + 28
+        Dim buttonsPos As Short = instLabelPos + 28
+        Dim formHeight As Short = buttonsPos + 28
 
         Dim formSize As New Size(420, formHeight)
         Dim inputBox As New Form()
@@ -418,7 +418,7 @@ Public Class Actions
         okButton.Size = New Size(75, 23)
         okButton.Text = "&OK"
         ' OK sits at 260 and Cancel at 340 on the 420-wide form, each 75 wide.
-        okButton.Location = New Point(formSize.Width - 80 - 80, cansButtonPos)
+        okButton.Location = New Point(formSize.Width - 80 - 80, buttonsPos)
         inputBox.Controls.Add(okButton)
 
         ' Add a Cancel button
@@ -427,7 +427,7 @@ Public Class Actions
         cancelButton.Name = "cancelButton"
         cancelButton.Size = New Size(75, 23)
         cancelButton.Text = "&Cancel"
-        cancelButton.Location = New Point(formSize.Width - 80, cansButtonPos)
+        cancelButton.Location = New Point(formSize.Width - 80, buttonsPos)
         inputBox.Controls.Add(cancelButton)
 
         ' Assign the buttons assignments
@@ -445,7 +445,7 @@ Public Class Actions
             If result = DialogResult.Cancel Then
                 Exit Do
             Else
-                If String.IsNullOrEmpty(inputPatten) OrElse Regex.IsMatch(textBox.Text, inputPatten) Then
+                If String.IsNullOrEmpty(inputPattern) OrElse Regex.IsMatch(textBox.Text, inputPattern) Then
                     inputList = textBox.Text.Split(",")
                     If inputList.Count <> numFields Then
                         MessageBox.Show("Incorrect number of fields entered", "Error Occurred", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -561,7 +561,7 @@ Public Class Actions
 
         ' This allows about five pixels per character, so 420 wraps at 84 characters and 960 at
         ' 192.
-        Dim questionLines As List(Of String) = SplitLonqAndMultiLineQuestions(question, maxControlWidth / 5)
+        Dim questionLines As List(Of String) = SplitLongAndMultiLineQuestions(question, maxControlWidth / 5)
 
         ' Create a form
         Dim selectionBox As New Form() With {
@@ -630,7 +630,7 @@ Public Class Actions
     ' function that takes a string and splits it up base on the length and number of lines specified
     ' first splits arounf the /r/n tags then works out if any further splits are required
 
-    Private Shared Function SplitLonqAndMultiLineQuestions(question As String, maxLineLenth As Short) As List(Of String)
+    Private Shared Function SplitLongAndMultiLineQuestions(question As String, maxLineLength As Short) As List(Of String)
 
         Dim questionLines As New List(Of String)
         ' Line breaks in the question are written as the four literal characters backslash, r,
@@ -640,7 +640,7 @@ Public Class Actions
 
         For Each multilineQuestion As String In multilineQuestions
             Dim inLine As New Text.StringBuilder
-            If multilineQuestion.Length <= maxLineLenth Then
+            If multilineQuestion.Length <= maxLineLength Then
                 ' if we're below the line length then add this to our list
                 questionLines.Add(multilineQuestion)
             Else
@@ -648,8 +648,8 @@ Public Class Actions
                 Dim wordArray As String() = multilineQuestion.Split(" ")
                 For Each word As String In wordArray
                     ' A word joins the line only while the line, the word and one space together
-                    ' stay under the limit, so a built line never reaches maxLineLenth.
-                    If inLine.Length < maxLineLenth And word.Length + 1 + inLine.Length < maxLineLenth Then
+                    ' stay under the limit, so a built line never reaches maxLineLength.
+                    If inLine.Length < maxLineLength And word.Length + 1 + inLine.Length < maxLineLength Then
                         inLine.Append(word + " ")
                     Else
                         questionLines.Add(inLine.ToString.Trim())
@@ -669,8 +669,8 @@ Public Class Actions
         Dim lineCount As Short = Math.Ceiling(question.Length / 85)
         Dim labelHeight As Short = 23 + ((lineCount - 1) * 16)
         Dim textBoxPos As Short = labelHeight + 5
-        Dim cansButtonPos As Short = textBoxPos + 28
-        Dim formHeight As Short = cansButtonPos + 28
+        Dim buttonsPos As Short = textBoxPos + 28
+        Dim formHeight As Short = buttonsPos + 28
 
         Dim formSize As New Size(420, formHeight)
         Dim selectionBox As New Form() With {
@@ -722,7 +722,7 @@ Public Class Actions
         okButton.Name = "okButton"
         okButton.Size = New Size(75, 23)
         okButton.Text = "&OK"
-        okButton.Location = New Point(formSize.Width - 80 - 80, cansButtonPos)
+        okButton.Location = New Point(formSize.Width - 80 - 80, buttonsPos)
         selectionBox.Controls.Add(okButton)
 
         ' Add a Cancel button
@@ -731,7 +731,7 @@ Public Class Actions
         cancelButton.Name = "cancelButton"
         cancelButton.Size = New Size(75, 23)
         cancelButton.Text = "&Cancel"
-        cancelButton.Location = New Point(formSize.Width - 80, cansButtonPos)
+        cancelButton.Location = New Point(formSize.Width - 80, buttonsPos)
         selectionBox.Controls.Add(cancelButton)
 
         ' Assign the buttons assignments

@@ -9,28 +9,28 @@ Public Class Alt_Form
             PelvirioSettings.Initialise()
 
             Me.Location = New Point(PelvirioSettings.WindowX, PelvirioSettings.WindowY)
-            Dim H As Integer = PelvirioSettings.ScreenHeight
-            Dim W As Integer = PelvirioSettings.ScreenWidth
-            Dim S As Integer = PelvirioSettings.SplitWidth
-            Dim X As Integer = PelvirioSettings.SplitHeight
+            Dim savedHeight As Integer = PelvirioSettings.ScreenHeight
+            Dim savedWidth As Integer = PelvirioSettings.ScreenWidth
+            Dim savedSplitWidth As Integer = PelvirioSettings.SplitWidth
+            Dim savedSplitHeight As Integer = PelvirioSettings.SplitHeight
 
-            Dim minW As Integer = PelvirioSettings.MinWidth
-            Dim MinH As Integer = PelvirioSettings.MinHeight
+            Dim savedMinWidth As Integer = PelvirioSettings.MinWidth
+            Dim savedMinHeight As Integer = PelvirioSettings.MinHeight
 
             ' Zero or negative stored values keep the designer size, so a saved size applies only
             ' when both height and width are positive.
-            If (H > 0) And (W > 0) Then
-                Me.Height = H
-                Me.Width = W
+            If (savedHeight > 0) And (savedWidth > 0) Then
+                Me.Height = savedHeight
+                Me.Width = savedWidth
             End If
 
             ' Only the stored height gates this. The actions box is docked to the bottom, so its
             ' height decides where the splitter sits.
-            If (X > 0) Then
-                gb_actions.Size = New Point(S, X)
+            If (savedSplitHeight > 0) Then
+                gb_actions.Size = New Size(savedSplitWidth, savedSplitHeight)
             End If
 
-            Me.MinimumSize = New Size(minW, MinH)
+            Me.MinimumSize = New Size(savedMinWidth, savedMinHeight)
 
         Catch ex As Exception
 
@@ -58,10 +58,10 @@ Public Class Alt_Form
         Try
 
 
-            PelvirioSettings.WindowX = Me.Location.X.ToString
-            PelvirioSettings.WindowY = Me.Location.Y.ToString
-            PelvirioSettings.ScreenHeight = Me.Size.Height.ToString
-            PelvirioSettings.ScreenWidth = Me.Size.Width.ToString
+            PelvirioSettings.WindowX = Me.Location.X
+            PelvirioSettings.WindowY = Me.Location.Y
+            PelvirioSettings.ScreenHeight = Me.Size.Height
+            PelvirioSettings.ScreenWidth = Me.Size.Width
             PelvirioSettings.SplitWidth = gb_actions.Size.Width
             PelvirioSettings.SplitHeight = gb_actions.Size.Height
             PelvirioSettings.MinWidth = Me.MinimumSize.Width

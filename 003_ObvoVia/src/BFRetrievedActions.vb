@@ -116,7 +116,7 @@ Public Class BFRetrievedActions
     End Sub
 
     Public Function invokePNRWatcherFromSmartpoint() As List(Of String)
-        Return (MainProcessing.ProcessActions(MainProcessing.Invoke(String.Empty)))
+        Return MainProcessing.ProcessActions(MainProcessing.Invoke(String.Empty))
     End Function
 
     Public Function invokePNRWatcherFromAPI(trigger As String, externalBookingFile As String) As ActionResults

@@ -11,10 +11,10 @@ Public Class ExceptionProcessor
 
         ' Follows the chain down to the innermost exception. For example, outer "A" with inner
         ' "B" gives "A", a newline, "Inner Exception: ", a newline, then "B".
-        Dim innermostException As Exception = ex.InnerException
-        While Not innermostException Is Nothing
-            sbErrorDetail.AppendFormat("{0}Inner Exception: {0}{1}", Environment.NewLine, innermostException.Message)
-            innermostException = innermostException.InnerException
+        Dim innerException As Exception = ex.InnerException
+        While Not innerException Is Nothing
+            sbErrorDetail.AppendFormat("{0}Inner Exception: {0}{1}", Environment.NewLine, innerException.Message)
+            innerException = innerException.InnerException
         End While
 
         Return sbErrorDetail.ToString

@@ -9,7 +9,6 @@ Imports PelvirioGalAccess
 Imports System.Web
 Imports System.Text
 Imports System.Data.SqlClient
-Imports Pelvirio.ApplicationFramework.DataAccess.DataBase
 Imports System.Linq
 ''' <summary>
 ''' Evaluates configured rules against the loaded booking file and carries out the actions of
@@ -77,7 +76,7 @@ Public Class MainProcessing
         Globals.ProcessingPNRWatcher = False
         ' This is checked after processing, so a database issue is reported even when rules ran.
         If Globals.DataBaseCommsError Then
-            actionResults.ExceptionArray.Add(New AlertActionItem() With {.TableType = "Exception", .Arguments = String.Format("DATABASE COMMS ISSUE - UNABLE TO COMMUNICATE WITH PNRWATCHER")})
+            actionResults.ExceptionArray.Add(New AlertActionItem() With {.TableType = "Exception", .Arguments = "DATABASE COMMS ISSUE - UNABLE TO COMMUNICATE WITH PNRWATCHER"})
         End If
         Return actionResults
 
@@ -313,10 +312,10 @@ Public Class MainProcessing
                                                 If alertArguments.IndexOf("Trigger") > -1 Then
                                                     Globals.InternalCancelTransmit = True
                                                 End If
-                                                If alertArguments.IndexOf("End") > -1 And CBool(Globals.lastCommandList.Any(Function(lc) lc.StartsWith("E") Or lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX"))) Then
+                                                If alertArguments.IndexOf("End") > -1 And Globals.lastCommandList.Any(Function(lc) lc.StartsWith("E") Or lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX")) Then
                                                     Globals.InternalCancelTransmit = True
                                                 End If
-                                                If alertArguments.IndexOf("TKP") > -1 And CBool(Globals.lastCommandList.Any(Function(lc) lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX"))) Then
+                                                If alertArguments.IndexOf("TKP") > -1 And Globals.lastCommandList.Any(Function(lc) lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX")) Then
                                                     Globals.InternalCancelTransmit = True
                                                 End If
                                                 ' InternalCancelTransmit is shared for the whole
@@ -364,10 +363,10 @@ Public Class MainProcessing
                                                     If alertArguments.IndexOf("Trigger") > -1 Then
                                                         Globals.InternalCancelTransmit = True
                                                     End If
-                                                    If alertArguments.IndexOf("End") > -1 And CBool(Globals.lastCommandList.Any(Function(lc) lc.StartsWith("E") Or lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX"))) Then
+                                                    If alertArguments.IndexOf("End") > -1 And Globals.lastCommandList.Any(Function(lc) lc.StartsWith("E") Or lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX")) Then
                                                         Globals.InternalCancelTransmit = True
                                                     End If
-                                                    If alertArguments.IndexOf("TKP") > -1 And CBool(Globals.lastCommandList.Any(Function(lc) lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX"))) Then
+                                                    If alertArguments.IndexOf("TKP") > -1 And Globals.lastCommandList.Any(Function(lc) lc.StartsWith("TKP") Or lc.StartsWith("HB") Or lc.StartsWith("RNEX")) Then
                                                         Globals.InternalCancelTransmit = True
                                                     End If
                                                     If Globals.InternalCancelTransmit Then

@@ -1,10 +1,7 @@
 Imports System.Collections.Generic
-Imports ObvoVia.net.travelport.webservices
 Imports System.Web.Services.Protocols
 Imports Microsoft.VisualBasic
 Imports PelvirioSOASharedModels.EncodeDecode
-Imports System.ServiceModel
-Imports System.ServiceModel.Channels
 Imports PelvirioSOASharedModels
 Imports PelvirioSOASharedModels.Authorisation
 Public Class NavWebServices
@@ -41,10 +38,10 @@ Public Class NavWebServices
                 Return _countryCodeFromIATACode(IATACode)
             End If
 
-            Dim complimentaryIATAInfo As IATAInfoRespDto = Pelvirio.ApplicationFramework.Shared.WebApiServices.Decoders.GetIATAInfoFromIATACode(IATACode)
+            Dim iataInfo As IATAInfoRespDto = Pelvirio.ApplicationFramework.Shared.WebApiServices.Decoders.GetIATAInfoFromIATACode(IATACode)
             ' Once stored, the result is served from the cache for the life of the process.
-            _countryCodeFromIATACode.Add(IATACode, complimentaryIATAInfo.CountryCodeTwoLetter)
-            Return complimentaryIATAInfo.CountryCodeTwoLetter
+            _countryCodeFromIATACode.Add(IATACode, iataInfo.CountryCodeTwoLetter)
+            Return iataInfo.CountryCodeTwoLetter
         End SyncLock
 
     End Function

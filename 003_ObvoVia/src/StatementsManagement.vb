@@ -183,9 +183,9 @@ Public Class StatementsManagement
         Try
             ' Only areas A to E are created. Loading replaces anything StatementsXML held before.
             StatementsXML.LoadXml("<statements><area name='A'/><area name='B'/><area name='C'/><area name='D'/><area name='E'/></statements>")
-            Dim IfoPath As String = IO.Path.GetDirectoryName(StatementsPath)
-            If Not Directory.Exists(IfoPath) Then
-                Directory.CreateDirectory(IfoPath)
+            Dim statementsFolder As String = IO.Path.GetDirectoryName(StatementsPath)
+            If Not Directory.Exists(statementsFolder) Then
+                Directory.CreateDirectory(statementsFolder)
             End If
             ' If the save fails, the in-memory document still holds the default areas.
             StatementsXML.Save(StatementsPath)

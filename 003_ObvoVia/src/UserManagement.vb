@@ -17,8 +17,8 @@ Public Class UserManagement
             'save the current customer name against the current customer so if it has changed the next function can check it.
             If Not CurrentUser = signOn Then 'current customer has changed so 
 
-                Dim sqlForTrigger As String = String.Format("Select * from Users WHERE Users.SON='{0}';", Replace(signOn, "'", "''"))
-                Using ds As DataSet = New dbFunctions(CurrentValidPCC).getDataFromDB(sqlForTrigger, "Users", Nothing, InAPIMode)
+                Dim sqlForUser As String = String.Format("Select * from Users WHERE Users.SON='{0}';", Replace(signOn, "'", "''"))
+                Using ds As DataSet = New dbFunctions(CurrentValidPCC).getDataFromDB(sqlForUser, "Users", Nothing, InAPIMode)
                     If ds Is Nothing Then
 
                         DataBaseCommsError = True

@@ -1,6 +1,5 @@
 Imports System.Xml
 Imports System.IO
-Imports System.Security.Policy
 Imports System.Xml.XPath
 Public Class Utils
     ''' <summary>
@@ -13,17 +12,17 @@ Public Class Utils
         ' Each of the three action slots is written only when its actiontype is non-empty.
         ' origxpath and tablesinfo are handled the same way. The doubled quotes become "" in the
         ' XSLT, an empty string literal.
-        Dim dt As String = "<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'><xsl:output method='xml' version='1.0' encoding='UTF-8' indent='yes' /><xsl:template match='NewDataSet'><ruledata><xsl:for-each select='" & rulesSearchString & "'><rule><rulename><xsl:value-of select='Rulename/.' /></rulename><xpath><xsl:value-of select='xpath' /></xpath><priority><xsl:value-of select='priority' /></priority><xsl:if test='actiontype1[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype1' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret1'/></xsl:attribute><xsl:value-of select='actionargs1' /></action></xsl:if><xsl:if test='actiontype2[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype2' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret2'/></xsl:attribute><xsl:value-of select='actionargs2' /></action></xsl:if><xsl:if test='actiontype3[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype3' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret3'/></xsl:attribute><xsl:value-of select='actionargs3' /></action></xsl:if><persistent><xsl:value-of select='Persistent' /></persistent><Triggers><xsl:value-of select='Triggers' /></Triggers><xsl:if test='origxpath[.!=""""]'><origxpath><xsl:value-of select='origxpath'/></origxpath></xsl:if><xsl:if test='tablesinfo[.!=""""]'><tablesinfo><xsl:for-each select='tablesinfo/tabledata'><tabledata><xsl:attribute name='name'><xsl:value-of select='@name'/></xsl:attribute><xsl:value-of select='.'/></tabledata></xsl:for-each></tablesinfo></xsl:if></rule></xsl:for-each></ruledata></xsl:template></xsl:stylesheet>"
+        Dim xslt As String = "<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'><xsl:output method='xml' version='1.0' encoding='UTF-8' indent='yes' /><xsl:template match='NewDataSet'><ruledata><xsl:for-each select='" & rulesSearchString & "'><rule><rulename><xsl:value-of select='Rulename/.' /></rulename><xpath><xsl:value-of select='xpath' /></xpath><priority><xsl:value-of select='priority' /></priority><xsl:if test='actiontype1[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype1' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret1'/></xsl:attribute><xsl:value-of select='actionargs1' /></action></xsl:if><xsl:if test='actiontype2[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype2' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret2'/></xsl:attribute><xsl:value-of select='actionargs2' /></action></xsl:if><xsl:if test='actiontype3[.!=""""]'><action><xsl:attribute name='type'><xsl:value-of select='actiontype3' /></xsl:attribute><xsl:attribute name='secret'><xsl:value-of select='actionsecret3'/></xsl:attribute><xsl:value-of select='actionargs3' /></action></xsl:if><persistent><xsl:value-of select='Persistent' /></persistent><Triggers><xsl:value-of select='Triggers' /></Triggers><xsl:if test='origxpath[.!=""""]'><origxpath><xsl:value-of select='origxpath'/></origxpath></xsl:if><xsl:if test='tablesinfo[.!=""""]'><tablesinfo><xsl:for-each select='tablesinfo/tabledata'><tabledata><xsl:attribute name='name'><xsl:value-of select='@name'/></xsl:attribute><xsl:value-of select='.'/></tabledata></xsl:for-each></tablesinfo></xsl:if></rule></xsl:for-each></ruledata></xsl:template></xsl:stylesheet>"
         Dim trans As New Xml.Xsl.XslTransform
-        Dim reader As XmlReader = New XmlTextReader(dt, XmlNodeType.Document, Nothing)
-        trans.Load(reader, Nothing, CType(Nothing, Evidence))
+        Dim reader As XmlReader = New XmlTextReader(xslt, XmlNodeType.Document, Nothing)
+        trans.Load(reader, Nothing, Nothing)
 
 
-        Dim result1 As StringWriter = New StringWriter()
-        trans.Transform(RulesManagement.CachedRules, Nothing, CType(result1, TextWriter), Nothing)
+        Dim result As New StringWriter()
+        trans.Transform(RulesManagement.CachedRules, Nothing, result, Nothing)
 
         reader = Nothing
-        Return result1.ToString
+        Return result.ToString
     End Function
 
     Private Shared intTimer As TIMERLib.TimerObj
@@ -56,8 +55,8 @@ Public Class Utils
 
         Dim txtTemp As New TextBox
         Dim maxChars As Short = Aggregate x In str Into Max(x.optionText.Length)
-        Dim DCSText As New String("T", maxChars)
-        Return TextRenderer.MeasureText(DCSText, txtTemp.Font).Width
+        Dim widestText As New String("T", maxChars)
+        Return TextRenderer.MeasureText(widestText, txtTemp.Font).Width
 
     End Function
 

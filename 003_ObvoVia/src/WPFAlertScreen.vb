@@ -27,9 +27,9 @@ Public Class WPFAlertScreen
         ' If one read fails, the values after it are skipped and the window opens with what was
         ' applied so far.
         Try
-            Dim Height As Integer = PelvirioSettings.ScreenHeight
-            Dim Width As Integer = PelvirioSettings.ScreenWidth
-            Dim SplitHeight As Integer = PelvirioSettings.SplitHeight
+            Dim savedHeight As Integer = PelvirioSettings.ScreenHeight
+            Dim savedWidth As Integer = PelvirioSettings.ScreenWidth
+            Dim savedSplitHeight As Integer = PelvirioSettings.SplitHeight
             Dim savedMinWidth As Integer = PelvirioSettings.MinWidth
             Dim savedMinHeight As Integer = PelvirioSettings.MinHeight
             Me.Left = PelvirioSettings.WindowX
@@ -37,13 +37,13 @@ Public Class WPFAlertScreen
             Me.MinHeight = savedMinHeight
             Me.MinWidth = savedMinWidth
             ' A zero or negative saved size keeps the size the window already has.
-            If Height > 0 And Width > 0 Then
-                Me.Height = Height
-                Me.Width = Width
+            If savedHeight > 0 And savedWidth > 0 Then
+                Me.Height = savedHeight
+                Me.Width = savedWidth
             End If
             ' Without a positive saved split, the row keeps its star sizing from the XAML.
-            If SplitHeight > 0 Then
-                actionsRow.Height = New GridLength(SplitHeight, GridUnitType.Pixel)
+            If savedSplitHeight > 0 Then
+                actionsRow.Height = New GridLength(savedSplitHeight, GridUnitType.Pixel)
             End If
         Catch ex As Exception
 

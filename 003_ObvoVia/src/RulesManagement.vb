@@ -143,7 +143,7 @@ Public Class RulesManagement
                     For Each tableNode As Xml.XmlNode In intCachedRules.SelectNodes("//rules/xpath[contains(., '[""$')]")
                         Dim tableData As Xml.XmlElement = intCachedRules.CreateElement("tablesinfo")
                         ' For evertime a table pattern appears, create sub nodes with the information from that table
-                        For Each tableMatch As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(tableNode.InnerText, "\""\$(?<Name>.*?)\$\""")
+                        For Each tableMatch As Match In Regex.Matches(tableNode.InnerText, "\""\$(?<Name>.*?)\$\""")
                             ' Get the table needed for this statement
                             Dim NameOfTable As String = tableMatch.Groups("Name").Value
 
@@ -155,12 +155,12 @@ Public Class RulesManagement
                                 Dim newXpath As New StringBuilder
                                 ' Entries are split on every comma, so a single value cannot
                                 ' contain one.
-                                Dim expressions As String() = expressionInTable.Split(CType(",", Char))
+                                Dim expressions As String() = expressionInTable.Split(","c)
                                 Dim lastExpression As Integer = expressions.Length - 1
                                 For expressionIndex As Integer = 0 To lastExpression
                                     ' if its in the format [A specific thing]Other thing then only check for [A specific thing]
                                     ' otherwise just check for anything that has Other thing in 
-                                    Dim originalAndPNRValue As System.Text.RegularExpressions.Match = Regex.Match(expressions(expressionIndex), "^\[(?<PNRValue>.*)\](?<DisplayValue>.*)", RegexOptions.None)
+                                    Dim originalAndPNRValue As Match = Regex.Match(expressions(expressionIndex), "^\[(?<PNRValue>.*)\](?<DisplayValue>.*)", RegexOptions.None)
                                     ' With a [value] prefix, only the bracketed value is compared,
                                     ' and the text after it is not searched.
                                     If originalAndPNRValue.Success Then
