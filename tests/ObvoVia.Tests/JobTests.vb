@@ -113,7 +113,7 @@ Public Class JobTests
         Assert.Equal("AirSeg[@HoursToNextFlight [. <  2 ]]", r.AlertArray(1).XPath)
     End Sub
 
-    ' invokePNRWatcher's Invoke half, called as it calls it (COM form): the terminal's booking, outside
+    ' The Invoke half of invokePNRWatcher (COM form): the terminal's booking, outside
     ' API mode; the terminal's window is active while it has a session, so the entry is cancelled.
     <Fact>
     Public Sub TerminalInvokeReadsTheHostBooking()
